@@ -40,6 +40,22 @@ Partial Public Class Calibrator
 
 #End Region
 
+    Public Sub New()
+        MyBase.New()
+
+        ' This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        ' This call provides a hook for you to add your own initialization code.
+        Me.InitializeComponentEx()
+
+        ' One instruction per state, and calibration data for each axis.
+        ReDim Me.m_STR_Instruction(CalibratorState.CS_LAST)
+        Me.m_CalData = New CPLPageOwner.CalibrationData(CPLPageOwner.AxisIndex.IDX_MAX)
+
+        Me.LoadDefaultStrings()
+    End Sub
+
     Private Sub InitializeComponentEx()
         Me.SuspendLayout()
 

@@ -56,6 +56,25 @@ Public Class EffectTester
         LoadDefaultStrings()
     End Sub
 
+    Private Sub InitializeComponentEx()
+        Me.SuspendLayout()
+
+        ' Magnitude runs up to DirectInput's full 10000; duration is in milliseconds, and its last
+        ' position, 10000, plays continuously.
+        SliderMagnitude.Maximum = 10000
+        SliderMagnitude.TickFrequency = 1000
+        SliderMagnitude.SmallChange = 500
+        SliderMagnitude.LargeChange = 1000
+        SliderDuration.Maximum = 10000
+        SliderDuration.TickFrequency = 1000
+        SliderDuration.SmallChange = 500
+        SliderDuration.LargeChange = 1000
+
+        InvisibleForm = New Form
+        InvisibleForm.Visible = False
+        Me.ResumeLayout(False)
+    End Sub
+
     Public Property Owner() As CPLPage.CPLPageOwner Implements CPLPageCommon.Owner
         Get
             Owner = m_Owner
@@ -356,6 +375,8 @@ Public Class EffectTester
                 If m_Device Is Nothing = False And m_EffectGuid.Equals(Guid.Empty) = False Then
                     m_Device.Acquire()
 
+                    m_EffectParam.SetAxes(m_EffectAxes)
+                    m_EffectParam.SetDirection(m_EffectDirection)
                     m_Effect = New EffectObject(m_EffectGuid, m_EffectParam, m_Device)
                     m_Effect.Start(1, EffectStartFlags.NoDownload)
                 End If
