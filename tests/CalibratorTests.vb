@@ -10,7 +10,6 @@ Public Class CalibratorTests
 
     <Fact>
     Sub TheWizardSavesTheMeasuredRangeAndDeadZone()
-        Gamepad.Plug()
         Using sheet As PropertySheet = ShowSheet(2)
             Dim closed As Boolean
             Calibrate(sheet, Sub(dialog)
@@ -39,7 +38,6 @@ Public Class CalibratorTests
 
     <Fact>
     Sub AGamepadButtonAdvancesAStepAndBackReturns()
-        Gamepad.Plug()
         Using sheet As PropertySheet = ShowSheet(2)
             Calibrate(sheet, Sub(dialog)
                                  Dim instruction As Label = Find(Of Label)(dialog, "LabelInstruction")
@@ -56,7 +54,6 @@ Public Class CalibratorTests
 
     <Fact>
     Sub ATooNarrowRangeIsRefusedWithAWarning()
-        Gamepad.Plug()
         Using sheet As PropertySheet = ShowSheet(2)
             Calibrate(sheet, Sub(dialog)
                                  Dim nextButton As Button = Find(Of Button)(dialog, "ButtonNext")

@@ -1,7 +1,6 @@
 Public Class EffectTesterTests
     <Fact>
     Sub StartPlaysTheChosenEffectAndStopStopsIt()
-        Gamepad.Plug()
         Using sheet As PropertySheet = ShowSheet(1)
             Find(Of DomainUpDown)(sheet, "DomainUpDownDirection").SelectedIndex = 0
             Find(Of TrackBar)(sheet, "SliderMagnitude").Value = 7000

@@ -65,8 +65,10 @@ Module Gamepad
         Return CType(parent.Controls.Find(name, True)(0), T)
     End Function
 
-    ' Shows the host's property sheet on one of its tabs: 0 Test, 1 Vibration, 2 Settings, 3 About.
+    ' Plugs the gamepad in centred and shows the host's property sheet on one of its tabs: 0 Test,
+    ' 1 Vibration, 2 Settings, 3 About.
     Function ShowSheet(ByVal tab As Integer) As PropertySheet
+        Plug()
         Dim sheet As New PropertySheet
         sheet.Show()
         CType(sheet.Controls(0), TabControl).SelectedIndex = tab

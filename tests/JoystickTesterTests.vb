@@ -24,7 +24,6 @@ Public Class JoystickTesterTests
 
     <Fact>
     Sub AnUnpluggedGamepadIsReportedAndTheSheetClosed()
-        Gamepad.Plug()
         Using sheet As PropertySheet = ShowSheet(0)
             Dim warning As String = Nothing
             Gamepad.DuringModal(Sub()

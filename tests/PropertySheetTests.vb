@@ -1,7 +1,6 @@
 Public Class PropertySheetTests
     <Fact>
     Sub SettingsResetClearsTheSavedCalibration()
-        Gamepad.Plug()
         Using sheet As PropertySheet = ShowSheet(2)
             sheet.SaveCalibrationData(New CPLPageOwner.CalibrationData(CPLPageOwner.AxisIndex.IDX_MAX))
             Assert.Equal("calibration data reset", Output(Sub() Find(Of Button)(sheet, "ButtonReset").PerformClick()).TrimEnd())
@@ -11,7 +10,6 @@ Public Class PropertySheetTests
 
     <Fact>
     Sub SettingsCalibrationResetsThenOpensTheCalibrator()
-        Gamepad.Plug()
         Using sheet As PropertySheet = ShowSheet(2)
             sheet.SaveCalibrationData(New CPLPageOwner.CalibrationData(CPLPageOwner.AxisIndex.IDX_MAX))
             Dim resetFirst As Boolean, calibrator As Calibrator = Nothing
@@ -28,7 +26,6 @@ Public Class PropertySheetTests
 
     <Fact>
     Sub AboutShowsTheHostsGamepad()
-        Gamepad.Plug()
         Using sheet As PropertySheet = ShowSheet(3)
             Dim device As DeviceInstance = Manager.GetDevices(DeviceClass.GameControl, EnumDevicesFlags.AllDevices)(0)
             Assert.Equal(device.InstanceGuid.ToString(), Find(Of TextBox)(sheet, "TextGUID").Text)
