@@ -8,6 +8,7 @@ Partial Class EffectTester
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If
+        If disposing Then InvisibleForm.Dispose()
         MyBase.Dispose(disposing)
     End Sub
 

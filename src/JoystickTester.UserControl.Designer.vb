@@ -8,6 +8,7 @@ Partial Class JoystickTester
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
+            InvisibleForm.Dispose()
         End If
         MyBase.Dispose(disposing)
     End Sub

@@ -184,6 +184,7 @@ Public Class JoystickTester
         g.FillEllipse(Brushes.DarkRed, -POVArrowButtonRadius, -POVArrowButtonRadius, POVArrowButtonRadius * 2, POVArrowButtonRadius * 2)
 
         g.Dispose()
+        outlinePen.Dispose()
         PicturePOV.Invalidate()
     End Sub
 
@@ -383,8 +384,8 @@ Public Class JoystickTester
                 dev.Properties.SetRange(ParameterHow.ById, id, inRange)
                 a = disp_size / (inRange.Max - inRange.Min)
                 b = a * inRange.Min + cursor_size / 2
-                a100 = 100 / inRange.Max
-                b100 = 100 * inRange.Min / inRange.Max
+                a100 = 100 / (inRange.Max - inRange.Min)
+                b100 = a100 * inRange.Min
             End If
         End Sub
     End Class
@@ -632,8 +633,8 @@ Start:
 
             m_XAxisScaler = New Scaler(m_Device, m_XAxisObjId, PictureXY.ClientSize.Width, CrossXY.Width)
             m_YAxisScaler = New Scaler(m_Device, m_YAxisObjId, PictureXY.ClientSize.Height, CrossXY.Height)
-            m_RzAxisScaler = New Scaler(m_Device, m_ZAxisObjId, PictureZR.ClientSize.Width, CrossZR.Width)
-            m_ZAxisScaler = New Scaler(m_Device, m_RzAxisObjId, PictureZR.ClientSize.Height, CrossZR.Height)
+            m_ZAxisScaler = New Scaler(m_Device, m_ZAxisObjId, PictureZR.ClientSize.Width, CrossZR.Width)
+            m_RzAxisScaler = New Scaler(m_Device, m_RzAxisObjId, PictureZR.ClientSize.Height, CrossZR.Height)
 
 
             PicturePOV.Visible = False
@@ -662,7 +663,7 @@ Start:
                     If Len(i.Name) <> 0 Then
                         ToolTip.SetToolTip(Button(j), i.Name)
                     Else
-                        ToolTip.SetToolTip(Button(j), m_STR_Button & " " & CStr(j))
+                        ToolTip.SetToolTip(Button(j), m_STR_Button & " " & CStr(j + 1))
                     End If
                 Else
                     Exit For
@@ -684,7 +685,9 @@ Start:
 #Region "Display current joystick state"
 
     Private Sub UpdateJoystickState()
-        Dim errcount As Long = 0
+        ' Shared with the nested call that LoadDeviceCaps makes while retrying, so the retries
+        ' stop after 16 failed reads in all.
+        Static errcount As Long
         Dim newstate As State
 Start:
         Try
@@ -698,6 +701,7 @@ Start:
             Dim js As JoystickState
             js = m_Device.CurrentJoystickState
             newstate = New State(js)
+            errcount = 0
 
         Catch e As Exception
 
@@ -706,6 +710,7 @@ Start:
             ' window; below that, each failure reopens the device and re-reads its objects before
             ' retrying.
             If errcount >= 16 Then
+                errcount = 0
                 ReleaseDirectInputObject()
                 If Not m_CalibrationMode Then MsgBox(m_STR_UnplugMessage, MsgBoxStyle.Exclamation, m_STR_Warning)
                 If Not (m_Owner Is Nothing) Then m_Owner.CloseRootWindow(Handle)
@@ -734,7 +739,7 @@ Start:
              (force Or Not (m_LastState.X = newstate.X) Or _
                           Not (m_LastState.Y = newstate.Y)))) Then
             CrossXY.Left = CInt(m_XAxisScaler.exec(newstate.X))
-            CrossXY.Top = CInt(m_XAxisScaler.exec(newstate.Y))
+            CrossXY.Top = CInt(m_YAxisScaler.exec(newstate.Y))
 
             Coord = "(" & CStr(m_XAxisScaler.exec100(newstate.X)) & "%" & "," & CStr(m_YAxisScaler.exec100(newstate.Y)) & "%" & ")"
             ToolTip.SetToolTip(PictureXY, Coord)
@@ -758,8 +763,8 @@ Start:
         If ((PictureZR.Visible And _
              (force Or Not (m_LastState.Z = newstate.Z) Or _
                           Not (m_LastState.Rz = newstate.Rz)))) Then
-            CrossZR.Left = CInt(m_ZAxisScaler.exec(newstate.Rz))
-            CrossZR.Top = CInt(m_RzAxisScaler.exec(newstate.Z))
+            CrossZR.Left = CInt(m_ZAxisScaler.exec(newstate.Z))
+            CrossZR.Top = CInt(m_RzAxisScaler.exec(newstate.Rz))
 
             Coord = "(" & CStr(m_ZAxisScaler.exec100(newstate.Z)) & "%" & "," & CStr(m_RzAxisScaler.exec100(newstate.Rz)) & "%" & ")"
             ToolTip.SetToolTip(PictureZR, Coord)

@@ -9,6 +9,7 @@ Partial Class PageSetting
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
+            InvisibleForm.Dispose()
         End If
         MyBase.Dispose(disposing)
     End Sub

@@ -51,7 +51,18 @@ Public Class DeviceProperties
     Public AutoCenter As Boolean
     Friend ReadOnly Ranges As New Dictionary(Of Integer, InputRange)
 
+    ' 0 to 65535, unless the gamepad file gives the axis another range, e.g. yrange=0..255.
     Public Function GetPhysicalRange(ByVal how As ParameterHow, ByVal id As Integer) As InputRange
+        Dim key As String = {"x", "y", "z", "rz"}(id - 1) & "range="
+        Dim path As String = Manager.GamepadFile()
+        If path IsNot Nothing Then
+            For Each line As String In IO.File.ReadAllLines(path)
+                If line.StartsWith(key) Then
+                    Dim bounds() As String = line.Substring(key.Length).Split(New String() {".."}, StringSplitOptions.None)
+                    Return New InputRange(CInt(bounds(0)), CInt(bounds(1)))
+                End If
+            Next
+        End If
         Return New InputRange(0, 65535)
     End Function
 
