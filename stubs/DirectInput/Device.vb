@@ -50,20 +50,10 @@ Public Class DeviceProperties
     Public AxisModeAbsolute As Boolean
     Public AutoCenter As Boolean
     Friend ReadOnly Ranges As New Dictionary(Of Integer, InputRange)
+    Friend ReadOnly PhysicalRanges As New Dictionary(Of Integer, InputRange)
 
-    ' 0 to 65535, unless the gamepad file gives the axis another range, e.g. yrange=0..255.
     Public Function GetPhysicalRange(ByVal how As ParameterHow, ByVal id As Integer) As InputRange
-        Dim key As String = {"x", "y", "z", "rz"}(id - 1) & "range="
-        Dim path As String = Manager.GamepadFile()
-        If path IsNot Nothing Then
-            For Each line As String In IO.File.ReadAllLines(path)
-                If line.StartsWith(key) Then
-                    Dim bounds() As String = line.Substring(key.Length).Split(New String() {".."}, StringSplitOptions.None)
-                    Return New InputRange(CInt(bounds(0)), CInt(bounds(1)))
-                End If
-            Next
-        End If
-        Return New InputRange(0, 65535)
+        Return PhysicalRanges(id)
     End Function
 
     Public Sub SetRange(ByVal how As ParameterHow, ByVal id As Integer, ByVal range As InputRange)
@@ -101,6 +91,15 @@ Public Class Device
         AddObject(axis, ObjectTypeGuid.YAxis, "Y", 0)
         AddObject(axis, ObjectTypeGuid.ZAxis, "Z", 0)
         AddObject(axis, ObjectTypeGuid.RzAxis, "Rz", 0)
+        ' Each axis's physical range, fixed while the device is open: 0 to 65535, unless the
+        ' gamepad file gives the axis another, e.g. yrange=0..255.
+        Dim lines() As String = IO.File.ReadAllLines(Manager.GamepadFile())
+        For id As Integer = 1 To 4
+            Dim key As String = {"x", "y", "z", "rz"}(id - 1) & "range="
+            Dim line As String = lines.FirstOrDefault(Function(l) l.StartsWith(key))
+            Dim bounds() As String = If(line Is Nothing, {"0", "65535"}, line.Substring(key.Length).Split(New String() {".."}, StringSplitOptions.None))
+            Properties.PhysicalRanges(id) = New InputRange(CInt(bounds(0)), CInt(bounds(1)))
+        Next
         AddObject(DeviceObjectTypeFlags.PointOfView, Guid.Empty, "Hat Switch", 0)
         For ii As Integer = 1 To 12
             AddObject(DeviceObjectTypeFlags.Button, Guid.Empty, "Button " & ii, 0)
