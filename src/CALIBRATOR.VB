@@ -13,7 +13,7 @@ Partial Public Class Calibrator
         CS_CONFIRM
         CS_LAST = CS_CONFIRM
     End Enum
-    Private Const THRESHOLD_DENOUNCE_SEC As Long = 1
+    Private Const THRESHOLD_DEBOUNCE_SEC As Long = 1
     'Range per axis must be wider than 1/4 of physical range
     Private Const THRESHOLD_RANGE As Double = 1 / 4
     'Center must be within 1/8 of physical range
@@ -108,7 +108,7 @@ Partial Public Class Calibrator
     Private Sub JoystickMonitor_ButtonPressed(ByVal idButton As Integer) Handles JoystickMonitor.ButtonPressed
         If Not Me.m_ButtonPressedHandling And _
             Me.ButtonNext.Enabled And _
-            DateTime.Now - Me.m_DebounceTime >= TimeSpan.FromSeconds(THRESHOLD_DENOUNCE_SEC) Then
+            DateTime.Now - Me.m_DebounceTime >= TimeSpan.FromSeconds(THRESHOLD_DEBOUNCE_SEC) Then
             Me.m_ButtonPressedHandling = True
             EndState()
             Me.m_ButtonPressedHandling = False
