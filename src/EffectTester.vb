@@ -175,7 +175,7 @@ Public Class EffectTester
                 ' Elapsed time over the requested span. For example, a 2,000,000 microsecond
                 ' duration is 2 s, so 0.5 s elapsed gives 0.25 and a bar Value of 2500 out of
                 ' 10000.
-                progressRatio = (Date.Now - m_EffectStartTime).Ticks / CType(TimeSpan.FromSeconds(m_EffectPlayingDuration / 1000000).Ticks, Double)
+                progressRatio = (Date.Now - m_EffectStartTime).Ticks / TimeSpan.FromSeconds(m_EffectPlayingDuration / 1000000).Ticks
                 ' Clamped to 0..1 so a clock change cannot push ProgressBar.Value outside its
                 ' range, which would throw.
                 If progressRatio < 0.0# Then
@@ -214,7 +214,6 @@ Public Class EffectTester
             ' try is not kept.
             ReleaseDirectInputObject()
 
-            Dim InstanceInfo As Guid
             Try
                 Dim sGuid As String = ""
                 If Me.m_Owner IsNot Nothing Then
@@ -231,11 +230,10 @@ Public Class EffectTester
                 ' An empty GUID leaves m_Device Nothing, so the next step throws and counts as a
                 ' failed attempt.
                 If Len(sGuid) Then
-                    InstanceInfo = CType(New Guid(sGuid), Guid)
-                    Me.m_Device = New Device(InstanceInfo)
+                    Me.m_Device = New Device(New Guid(sGuid))
                     ' Force feedback requires exclusive access, and Background keeps the device
                     ' usable while the window is not in front.
-                    Me.m_Device.SetCooperativeLevel(CType(InvisibleForm, Form), CooperativeLevelFlags.Background Or CooperativeLevelFlags.Exclusive)
+                    Me.m_Device.SetCooperativeLevel(InvisibleForm, CooperativeLevelFlags.Background Or CooperativeLevelFlags.Exclusive)
 
                 End If
 
