@@ -208,7 +208,7 @@ Public Class EffectTester
     End Sub
 
     Private Sub InitializeDirectInputObject()
-        Dim unplugException As Long = 0
+        Dim errcount As Long = 0
         While True
             ' Each attempt starts from a released device, so a half-opened device from a failed
             ' try is not kept.
@@ -246,11 +246,11 @@ Public Class EffectTester
 
                 ' device not plugged in or unplugged
             Catch ex As System.Exception
-                unplugException += 1
+                errcount += 1
 
                 ' After 16 failed attempts the user is warned, and the page's root window is
                 ' closed when an owner exists.
-                If unplugException >= 16 Then
+                If errcount >= 16 Then
                     MsgBox(Me.m_STR_UnplugMessage, MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, Me.m_STR_Warning)
                     ReleaseDirectInputObject()
                     If (Not m_Owner Is Nothing) Then
@@ -363,7 +363,7 @@ Public Class EffectTester
     End Sub
 
     Private Sub StartEffect()
-        Dim unplugException As Long = 0
+        Dim errcount As Long = 0
         While True
             Try
                 ' Disposes any previous effect and unacquires the device before acquiring again
@@ -383,9 +383,9 @@ Public Class EffectTester
 
                 ' device not plugged in or unplugged
             Catch ex As System.Exception
-                unplugException += 1
+                errcount += 1
 
-                If unplugException >= 16 Then
+                If errcount >= 16 Then
                     StopEffect()
                     MsgBox(Me.m_STR_UnplugMessage, MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, Me.m_STR_Warning)
                     If (Not m_Owner Is Nothing) Then
