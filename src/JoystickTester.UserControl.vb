@@ -37,17 +37,17 @@ Public Class JoystickTester
         Dim i As Long
         Dim x, y As Integer
         For i = LBound(Button) To UBound(Button)
-            x = CInt((10 + 38 * (i Mod 8)))
-            y = CInt((24 + 38 * (i \ 8)))
+            x = CInt(10 + 38 * (i Mod 8))
+            y = CInt(24 + 38 * (i \ 8))
             Button(i) = New Label
 
             With Button(i)
                 .Location = New System.Drawing.Point(x, y)
                 .Name = "LabelButton " & i
                 .Size = New System.Drawing.Size(ButtonSize, ButtonSize)
-                .TabIndex = CInt((i + 1))
+                .TabIndex = CInt(i + 1)
                 .TabStop = False
-                .Text = CStr((i + 1))
+                .Text = CStr(i + 1)
                 .ForeColor = Color.Black
                 .BackColor = Color.Transparent
                 .TextAlign = ContentAlignment.MiddleCenter
@@ -126,7 +126,7 @@ Public Class JoystickTester
     ''' </summary>
     Private Function NewArrowPath(ByVal angle As Single, ByVal length As Single) As GraphicsPath
         Dim gp As New GraphicsPath
-        Dim theta As Single = CSng((angle * Math.PI / 180))
+        Dim theta As Single = CSng(angle * Math.PI / 180)
 
         ' Side effect: sets the radii UpdatePOV draws with, so this must run before the first
         ' UpdatePOV. With 22.5 degrees the centre radius is sin(11.25 degrees), about 0.195, and
@@ -140,8 +140,8 @@ Public Class JoystickTester
         ' (180 - 22.5) / 2 = 78.75 degrees, the angle at which the arc starts and ends, so the two
         ' lines join the arc ends to the tip at (length, 0) and close the outline.
         theta = CSng((Math.PI - theta) / 2)
-        gp.AddLine(CSng((POVArrowCenterRadius * Math.Cos(-theta))), CSng((POVArrowCenterRadius * Math.Sin(-theta))), length, 0)
-        gp.AddLine(length, 0, CSng((POVArrowCenterRadius * Math.Cos(theta))), CSng((POVArrowCenterRadius * Math.Sin(theta))))
+        gp.AddLine(CSng(POVArrowCenterRadius * Math.Cos(-theta)), CSng(POVArrowCenterRadius * Math.Sin(-theta)), length, 0)
+        gp.AddLine(length, 0, CSng(POVArrowCenterRadius * Math.Cos(theta)), CSng(POVArrowCenterRadius * Math.Sin(theta)))
 
         NewArrowPath = gp
     End Function
@@ -288,7 +288,7 @@ Public Class JoystickTester
     Private CrossBitmap As Bitmap
     Private ButtonDownBitmap As Bitmap
     Private ButtonUpBitmap As Bitmap
-    Private Button(0 To 17) As Label
+    Private Button(0 To MaxButtons - 1) As Label
     Private CrossXY As PictureBox
     Private CrossZR As PictureBox
     Private ArrowPath As GraphicsPath
@@ -675,7 +675,7 @@ Start:
             UpdateJoystickState()
             m_Timer.Enabled = True
         End If
-        FrameCoord.Visible = ((PictureXY.Visible Or PictureZR.Visible) Or PicturePOV.Visible)
+        FrameCoord.Visible = PictureXY.Visible Or PictureZR.Visible Or PicturePOV.Visible
         ' The button frame is shown only when the device reports at least one button.
         FrameButton.Visible = Button(0).Visible
     End Sub
@@ -735,9 +735,9 @@ Start:
         If force Then m_ForceUpdate = False
 
         Dim Coord As String
-        If ((PictureXY.Visible And _
+        If PictureXY.Visible And _
              (force Or Not (m_LastState.X = newstate.X) Or _
-                          Not (m_LastState.Y = newstate.Y)))) Then
+                          Not (m_LastState.Y = newstate.Y)) Then
             CrossXY.Left = CInt(m_XAxisScaler.exec(newstate.X))
             CrossXY.Top = CInt(m_YAxisScaler.exec(newstate.Y))
 
@@ -760,9 +760,9 @@ Start:
             End If
         End If
 
-        If ((PictureZR.Visible And _
+        If PictureZR.Visible And _
              (force Or Not (m_LastState.Z = newstate.Z) Or _
-                          Not (m_LastState.Rz = newstate.Rz)))) Then
+                          Not (m_LastState.Rz = newstate.Rz)) Then
             CrossZR.Left = CInt(m_ZAxisScaler.exec(newstate.Z))
             CrossZR.Top = CInt(m_RzAxisScaler.exec(newstate.Rz))
 
@@ -785,15 +785,15 @@ Start:
             End If
         End If
 
-        If ((PicturePOV.Visible And _
-             (force Or Not (m_LastState.POV(0) = newstate.POV(0))))) Then
+        If PicturePOV.Visible And _
+             (force Or Not (m_LastState.POV(0) = newstate.POV(0))) Then
             ' POV is in hundredths of a degree, e.g. 9000 becomes 90; a negative value stays
             ' negative, which UpdatePOV draws as centred.
             UpdatePOV(newstate.POV(0) / 100)
             If newstate.POV(0) < 0 Then
                 ToolTip.SetToolTip(PicturePOV, m_STR_NoPOVVal)
             Else
-                ToolTip.SetToolTip(PicturePOV, CStr((newstate.POV(0) \ 100)))
+                ToolTip.SetToolTip(PicturePOV, CStr(newstate.POV(0) \ 100))
             End If
         End If
 
