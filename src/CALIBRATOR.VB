@@ -229,7 +229,7 @@ Partial Public Class Calibrator
     End Function
 
     Private Function DoDeadZone() As Boolean
-        Dim uSucc As Boolean, info() As JoystickTester.RangeInfo, ii As Long, lMidVal As Long, lPhyRange As Long, lReadRange As Long
+        Dim uSucc As Boolean, info() As JoystickTester.RangeInfo, ii As Long, lPhyRange As Long, lReadRange As Long
         info = Me.JoystickMonitor.Range()
         uSucc = True
 
