@@ -93,11 +93,11 @@ Public Class Device
         AddObject(axis, ObjectTypeGuid.RzAxis, "Rz", 0)
         ' Each axis's physical range, fixed while the device is open: 0 to 65535, unless the
         ' gamepad file gives the axis another, e.g. yrange=0..255.
-        Dim lines() As String = IO.File.ReadAllLines(Manager.GamepadFile())
+        Dim values As Dictionary(Of String, String) = GamepadValues(Manager.GamepadFile())
         For id As Integer = 1 To 4
-            Dim key As String = {"x", "y", "z", "rz"}(id - 1) & "range="
-            Dim line As String = lines.FirstOrDefault(Function(l) l.StartsWith(key))
-            Dim bounds() As String = If(line Is Nothing, {"0", "65535"}, line.Substring(key.Length).Split(New String() {".."}, StringSplitOptions.None))
+            Dim range As String = Nothing
+            If Not values.TryGetValue({"x", "y", "z", "rz"}(id - 1) & "range", range) Then range = "0..65535"
+            Dim bounds() As String = range.Split(New String() {".."}, StringSplitOptions.None)
             Properties.PhysicalRanges(id) = New InputRange(CInt(bounds(0)), CInt(bounds(1)))
         Next
         AddObject(DeviceObjectTypeFlags.PointOfView, Guid.Empty, "Hat Switch", 0)
@@ -135,18 +135,26 @@ Public Class Device
         Console.WriteLine("force feedback: stop")
     End Sub
 
-    ' The gamepad file's key=value lines: x, y, z and rz, pov (hundredths of a degree, -1 when
+    ' The gamepad file's key=value lines, by key in lower case.
+    Private Shared Function GamepadValues(ByVal path As String) As Dictionary(Of String, String)
+        Dim values As New Dictionary(Of String, String)
+        For Each line As String In IO.File.ReadAllLines(path)
+            Dim pair() As String = line.Split("="c)
+            If pair.Length = 2 Then values(pair(0).Trim().ToLowerInvariant()) = pair(1).Trim()
+        Next
+        Return values
+    End Function
+
+    ' The readings in the gamepad file: x, y, z and rz, pov (hundredths of a degree, -1 when
     ' centred) and buttons (the numbers, from 1, of the buttons held down).
     Public ReadOnly Property CurrentJoystickState() As JoystickState
         Get
             Dim path As String = Manager.GamepadFile()
             If path Is Nothing Then Throw New InvalidOperationException("The device is not attached.")
             Dim state As New JoystickState
-            For Each line As String In IO.File.ReadAllLines(path)
-                Dim pair() As String = line.Split("="c)
-                If pair.Length <> 2 Then Continue For
-                Dim value As String = pair(1).Trim()
-                Select Case pair(0).Trim().ToLowerInvariant()
+            For Each pair As KeyValuePair(Of String, String) In GamepadValues(path)
+                Dim value As String = pair.Value
+                Select Case pair.Key
                     Case "x" : state.X = Reading(1, value)
                     Case "y" : state.Y = Reading(2, value)
                     Case "z" : state.Z = Reading(3, value)
